@@ -1,0 +1,77 @@
+''' <summary>
+''' Maps option IDs to value names and reads them from HKEY_CURRENT_USER\Software\Obnebex.
+''' </summary>
+Public Class Cls_GetRegistOption
+
+    ''' <summary>
+    '''   オプションID→登録データ名の変換
+    ''' </summary>
+    ''' <param name="intOpID">オプションID</param>
+    ''' <returns>登録データ名 ""は定義なし</returns>
+    Public Function Get_OptionItemIdToRegValName(intOpID As Integer) As String
+        On Error GoTo errHandler
+
+        Dim strRegVal As String = ""
+        ' IDs not listed, including gaps such as 13 or 66, return "".
+        Select Case intOpID
+            Case 11 : strRegVal = "opBellatraSvrHostUrl" '❒AHISクラウド用リンクサーバー設定
+            Case 12 : strRegVal = "opBellatraSvrLinkMode" '❒AHISへの連携種別
+            Case 60 : strRegVal = "opOrcaLinkStartDate" '☆ORCAへの連携起点の日付
+            Case 61 : strRegVal = "opOrcaOperationType" '☆ORCA運用種別
+            Case 62 : strRegVal = "opOrcaSvrAddress" '☆ORCA運用 HOSTサーバーアドレス
+            Case 63 : strRegVal = "opOrcaPortNo" '☆ORCA運用 ポート番号
+            Case 64 : strRegVal = "opOrcaAuthUserName" '☆ORCA運用 クラウドログイン ユーザー名
+            Case 65 : strRegVal = "opOrcaAuthUserPasswd" '☆ORCA運用 クラウドログイン　パスワード
+            Case 71 : strRegVal = "opOrcaCloudSslAuthMode" '☆ORCAクラウド　クライアント証明書連携モード
+            Case 72 : strRegVal = "opOrcaCloudSslCertFileName" '☆ORCAクラウド ssl連携 証明書ファイル名
+            Case 73 : strRegVal = "opOrcaCloudSslCertFilePasswd" '☆ORCAクラウド ssl連携 証明書パスワード
+            Case 76 : strRegVal = "opOrcaPaNoKeta" '☆ORCA患者番号ケタ数
+            Case 81 : strRegVal = "opOrcaOptionLinkGetPatient" '☆ORCAオプション　新規連携時には保険者コンボ値を有効にする
+            Case 90 : strRegVal = "opOrcaOptionWatchingDataApiSec" '☆ORCA　データイベント監視API　自動実行時間(秒）
+            Case 91 : strRegVal = "opOrcaOptionApiTimeoutSec" '☆ORCA　API接続タイムアウト(秒）
+            Case 92 : strRegVal = "opOrcaOptionApiEventWatchingSec" '☆ORCA　データイベント監視API　ポーリング時間(秒)
+            Case 93 : strRegVal = "opOrcaOptionApiEventNotCmdContinue" '☆ORCA　データイベント処理無しの場合に削除せず再検索化
+        End Select
+
+        Return strRegVal
+        '---------------------------------------------
+        Exit Function
+' On an error the function returns Nothing rather than "".
+errHandler:
+        '----------------------------------------------------
+    End Function
+
+
+    ''' <summary>
+    '''   設定オプション値（レジストリ）を取得する
+    ''' </summary>
+    ''' <param name="intOpID">オプションid</param>
+    ''' <returns>レジスト値、なしの場合は"",Nothingは異常</returns>
+    Public Function Get_OptionItemRegData(intOpID As Integer) As String
+        On Error GoTo errHandler
+
+        ' Set first so that an error leaves Nothing. Callers can then tell an error from a missing
+        ' value, which returns "".
+        Get_OptionItemRegData = Nothing
+        Dim strRegFolder As String = "HKEY_CURRENT_USER\Software\Obnebex"
+        Dim strRegVal As String = Get_OptionItemIdToRegValName(intOpID)
+        Dim rtVal As String = ""
+        ' GetValue returns the default Nothing both when the key is missing and when the value is
+        ' absent.
+        Dim regData = My.Computer.Registry.GetValue(strRegFolder, strRegVal, Nothing)
+        If IsNothing(regData) = False Then
+            ' A DWORD value comes back as an Integer and converts to its decimal text, so 30 gives
+            ' "30".
+            rtVal = CType(regData, String)
+        Else
+            rtVal = ""
+        End If
+        Return rtVal
+        '=======================================================================
+        Exit Function
+        '-----------------------------------------------------------------------
+errHandler:
+        '-----------------------------------------------------------------------
+    End Function
+
+End Class

@@ -118,11 +118,21 @@ Public Module ProgramDomain
         main.Invoke(action)
     End Sub
 
+    ''' <summary>Starts action on the UI thread without waiting, for clicks that open a modal box.</summary>
+    Public Sub OnUiLater(action As Action)
+        OpenForms().First().BeginInvoke(action)
+    End Sub
+
     Public Function OnUi(Of T)(fn As Func(Of T)) As T
         Dim result As T
         OnUi(Sub() result = fn())
         Return result
     End Function
+
+    ''' <summary>Clicks a control as the mouse does (CheckBox has no PerformClick).</summary>
+    Public Sub ClickControl(control As Control)
+        control.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+    End Sub
 
     ''' <summary>Polls until check is true or the time is up; returns the last check.</summary>
     Public Function WaitUntil(check As Func(Of Boolean), Optional timeoutSec As Integer = 20) As Boolean

@@ -207,20 +207,19 @@ L0:
                     Me.Txt_BellatraSvrHostUrl.Text = strRegVal
                 Case tpORCA_REG_OPITON_ITEM_ID.OPT_BELLATRA_LINK_MODE
                     If IsNumeric(strRegVal) Then
-                        Me.Cmb_BellatraLinkMode.SelectedValue = CInt(strRegVal)
+                        Me.Cmb_BellatraLinkMode.SelectedValue = strRegVal
                     End If
 
                 Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_OPERA_TYPE
                     If IsNumeric(strRegVal) Then
-                        Me.Cmb_OrcaOperationType.SelectedValue = CInt(strRegVal)
+                        Me.Cmb_OrcaOperationType.SelectedValue = strRegVal
                     End If
 
                 Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_LINKSTARTDATE
-                    ' The start date goes only into udtOrcaLinkOption here. Dat_LinkStartDate is
-                    ' not set from it.
                     With udtOrcaLinkOption
                         If IsDate(strRegVal) Then
                             .strLinkStartDate = CStr(strRegVal)
+                            Me.Dat_LinkStartDate.Value = CDate(strRegVal)
 
                         Else
                             .strLinkStartDate = Format(Now(), "yyyy/MM/dd")
@@ -383,7 +382,7 @@ L0:
             Return False
         End If
 
-        If Microsoft.VisualBasic.Strings.Right(Me.Txt_BellatraSvrHostUrl.Text, 6) <> "/BELLATRA/" Then
+        If Microsoft.VisualBasic.Strings.Right(Me.Txt_BellatraSvrHostUrl.Text, 10) <> "/BELLATRA/" Then
             MsgBox("[AHISサーバーURL]の最後は必ず「/BELLATRA/」を設定する必要があります。", vbExclamation + vbOKOnly, "エラーメッセージ")
             Return False
         End If

@@ -90,6 +90,14 @@ Public Class LinkTests
     <Fact>
     Public Sub RefusedCallsAndEmptyCommandFilesAreReported()
         WithStubs(AddressOf FailureBody)
+        WithStubs(AddressOf OrcaNotRunningBody)
+    End Sub
+
+    Private Shared Sub OrcaNotRunningBody()
+        StartWithOptions("opOrcaPortNo", "18009")
+        Threading.Thread.Sleep(1000)
+        SendCommand(Command("42", GetPatient1))
+        Assert.Contains("<Api_Result type=""string"">11</Api_Result>", WaitUpload("orca/AHORAPI42.xml"))
     End Sub
 
     Private Shared Sub FailureBody()

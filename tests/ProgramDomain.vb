@@ -114,13 +114,12 @@ Public Module ProgramDomain
 
     ''' <summary>Runs action on the program's UI thread.</summary>
     Public Sub OnUi(action As Action)
-        Dim main = OpenForms().First()
-        main.Invoke(action)
+        WaitForm(Function(f) True).Invoke(action)
     End Sub
 
     ''' <summary>Starts action on the UI thread without waiting, for clicks that open a modal box.</summary>
     Public Sub OnUiLater(action As Action)
-        OpenForms().First().BeginInvoke(action)
+        WaitForm(Function(f) True).BeginInvoke(action)
     End Sub
 
     Public Function OnUi(Of T)(fn As Func(Of T)) As T

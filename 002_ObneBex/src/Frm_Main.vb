@@ -525,7 +525,7 @@ tmrUpdCmdOld_Err:
                 bolLinkStatus = False
             End If
             '
-            If .pmReqestStatusCode <> 200 Then
+            If .pmReqestStatusCode <> "200" Then
                 bolLinkStatus = False
             End If
             '

@@ -22,7 +22,13 @@ Partial Class Frm_WatchingOrcaEvents
     'コード エディターを使って変更しないでください。
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.Tmr_WatchingOrcaEvents = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
+        '
+        'Tmr_WatchingOrcaEvents
+        '
+        Me.Tmr_WatchingOrcaEvents.Interval = 10000
         '
         'Frm_WatchingOrcaEvents
         '
@@ -37,4 +43,5 @@ Partial Class Frm_WatchingOrcaEvents
         Me.ResumeLayout(False)
 
     End Sub
+    Friend WithEvents Tmr_WatchingOrcaEvents As System.Windows.Forms.Timer
 End Class

@@ -1,12 +1,16 @@
 #!/bin/bash
-# Starts RalroVel, the patch applier, here: builds it, gives it an X display when none is set, and
-# runs it under Mono with MONO_IOMAP=all.
+# Starts RalroVel, the patch applier, here: installs both programs (install.sh) into INSTALL_DIR,
+# gives it an X display when none is set, and runs it from there under Mono with MONO_IOMAP=all;
+# it applies INSTALL_DIR/PatchArchives, if there is one, and starts ObneBex again.
 set -eu
 cd "$(dirname "$0")"
-dotnet build 001_RalroVel/src/RalroVel.vbproj -nologo -v q
+export INSTALL_DIR="${INSTALL_DIR:-$HOME/Quarirel/ObneBex}" MONO_IOMAP=all
+./install.sh > /dev/null
+trap 'kill $(jobs -p) 2>/dev/null' EXIT
 if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:99
     Xvfb "$DISPLAY" -screen 0 1280x1024x24 &
     sleep 1
 fi
-MONO_IOMAP=all mono 001_RalroVel/src/bin/Debug/net48/RalroVel.exe
+mono "$INSTALL_DIR/RalroVel.exe" || true
+while pgrep -f "$INSTALL_DIR/" > /dev/null; do sleep 1; done

@@ -27,13 +27,16 @@ Public Module ProgramDomain
     End Sub
 
     Private Sub RunBody()
+        Dim failure As String = Nothing
         Try
             CType(AppDomain.CurrentDomain.GetData("body"), CrossAppDomainDelegate)()
         Catch ex As Exception
-            AppDomain.CurrentDomain.SetData("failure", ex.ToString())
-        Finally
-            EndProgram()
+            failure = ex.ToString()
         End Try
+        Dim leftOpen = EndProgram()
+        If failure IsNot Nothing OrElse leftOpen <> "" Then
+            AppDomain.CurrentDomain.SetData("failure", failure & leftOpen)
+        End If
     End Sub
 
     ''' <summary>Starts the program's Main on its own UI thread.</summary>
@@ -50,15 +53,23 @@ Public Module ProgramDomain
         Return programThread.Join(timeoutSec * 1000)
     End Function
 
-    Private Sub EndProgram()
-        If programThread Is Nothing OrElse Not programThread.IsAlive Then Return
+    ''' <summary>Ends the program as its exit menu does; returns the message boxes still open then.</summary>
+    Private Function EndProgram() As String
+        Dim leftOpen = ""
+        If programThread Is Nothing OrElse Not programThread.IsAlive Then Return leftOpen
         Thread.Sleep(300)
         Try
             OnUi(Sub() Application.Exit())
         Catch ex As Exception
         End Try
-        programThread.Join(10000)
-    End Sub
+        Dim limit = Now.AddSeconds(20)
+        While Not programThread.Join(200) AndAlso Now < limit
+            If OpenForms().Any(Function(f) f.GetType().Name = "MessageBoxForm") Then
+                leftOpen &= vbLf & "left open: " & AnswerMessage(DialogResult.OK, 1)
+            End If
+        End While
+        Return leftOpen
+    End Function
 
     Private Function OpenForms() As Form()
         For intTry = 1 To 10
@@ -142,4 +153,31 @@ Public Module ProgramDomain
         End While
         Return True
     End Function
+End Module
+
+''' <summary>
+''' Run as `mono ObneBex.Tests.exe PROGRAM.exe CONFIG`: runs the program as RunInDomain does, prints
+''' each message box it shows ("caption: text") and answers it OK, until the program ends. For a
+''' program that ends itself with End, which would end the test run as well.
+''' </summary>
+Public Module MessageProbe
+    Public Sub Main(args As String())
+        Dim setup As New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = args(1)}
+        Dim domain = AppDomain.CreateDomain("probe", Nothing, setup)
+        domain.SetData("program", args(0))
+        domain.DoCallBack(AddressOf PrintMessages)
+    End Sub
+
+    Private Sub PrintMessages()
+        StartProgram(CStr(AppDomain.CurrentDomain.GetData("program")))
+        While Not ProgramEnded(1)
+            Try
+                Dim message = WaitMessage(1)
+                Console.WriteLine(message)
+                Console.Out.Flush()
+                Answer(DialogResult.OK)
+            Catch ex As TimeoutException
+            End Try
+        End While
+    End Sub
 End Module

@@ -9,7 +9,7 @@ export HOME=$(mktemp -d) MONO_IOMAP=all
 mkdir -p "$HOME/Downloads"
 xvfb-run -a -s "-screen 0 1280x1024x24" \
     mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    bin/Debug/net48/ObneBex.Tests.dll -noappdomain -parallel none -xml "$HOME/results.xml" || true
+    bin/Debug/net48/ObneBex.Tests.exe -noappdomain -parallel none -xml "$HOME/results.xml" || true
 python3 - "$HOME/results.xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 runs = ET.parse(sys.argv[1]).getroot().findall('assembly')

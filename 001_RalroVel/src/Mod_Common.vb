@@ -19,7 +19,7 @@ Module Mod_Common
             (System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length > 1 Then
             Application.Exit()
         Else
-            bellatraOrcaLinkPath = cnBELLATRA_ORCA_LINK_FOLDER_PATH
+            bellatraOrcaLinkPath = If(System.Configuration.ConfigurationManager.AppSettings("BELLATRA_ORCA_LINK_FOLDER_PATH"), cnBELLATRA_ORCA_LINK_FOLDER_PATH)
 
             ' Form生成
             Dim frmMain As Frm_Main = New Frm_Main With {

@@ -5,6 +5,7 @@ Public Class Cls_UpdatePatch
     Const cnBELLATRA_ORCA_UPDATE_PATCH_ZIP_FILE_NAME As String = "ahorcalinkuppatch.zip"
     Const cnBELLATRA_ORCA_PATCH_UPDATE_EXE As String = "RalroVel.exe"
 
+    Private strDownloadsFolderUrl As String = If(System.Configuration.ConfigurationManager.AppSettings("BELLATRA_ORCA_LINK_SUPPORT_DOWNLOADS_FOLDER_URL"), cnBELLATRA_ORCA_LINK_SUPPORT_DOWNLOADS_FOLDER_URL)
     Private strOnErrMsgText As String = ""
     Private rstrImpFileRowData() As String
     Private rstrFileColValue() As String
@@ -88,7 +89,7 @@ LABEL_ERROR:
         On Error GoTo LABEL_ERROR
 
         Dim strDownLoadURL As String = ""
-        strDownLoadURL = cnBELLATRA_ORCA_LINK_SUPPORT_DOWNLOADS_FOLDER_URL & cnBELLATRA_ORCA_UPDATE_PATCH_INF_TXT_FILE_NAME
+        strDownLoadURL = strDownloadsFolderUrl & cnBELLATRA_ORCA_UPDATE_PATCH_INF_TXT_FILE_NAME
 
         If Dir(strDownloadFile) <> "" Then
             My.Computer.FileSystem.DeleteFile(strDownloadFile)
@@ -278,7 +279,7 @@ LABEL_ERROR:
         On Error GoTo LABEL_ERROR
 
         Dim strDownLoadURL As String = ""
-        strDownLoadURL = cnBELLATRA_ORCA_LINK_SUPPORT_DOWNLOADS_FOLDER_URL & cnBELLATRA_ORCA_UPDATE_PATCH_ZIP_FILE_NAME
+        strDownLoadURL = strDownloadsFolderUrl & cnBELLATRA_ORCA_UPDATE_PATCH_ZIP_FILE_NAME
 
         If Dir(strDownloadFile) <> "" Then
             My.Computer.FileSystem.DeleteFile(strDownloadFile)

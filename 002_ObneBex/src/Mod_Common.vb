@@ -50,7 +50,7 @@ Module Mod_Common
             (System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length > 1 Then
             Application.Exit()
         Else
-            bellatraOrcaLinkPath = cnBELLATRA_ORCA_LINK_FOLDER_PATH
+            bellatraOrcaLinkPath = If(System.Configuration.ConfigurationManager.AppSettings("BELLATRA_ORCA_LINK_FOLDER_PATH"), cnBELLATRA_ORCA_LINK_FOLDER_PATH)
             bellatraDownloadFolderPath = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Downloads"
 
             ' Form生成(タスクトレイ常駐)

@@ -34,7 +34,7 @@ Public Class LinkTests
 
     Private Shared Sub PortLinkBody()
         StartWithOptions()
-        Threading.Thread.Sleep(1000)
+        Assert.True(UdpBound())
         SendCommand(Command("11", GetPatient1))
         SendCommand(Command("12", AcceptPatient2, "apipostdata=" & AcceptData))
         Dim patient = WaitUpload("orca/AHORAPI11.xml")
@@ -72,7 +72,7 @@ Public Class LinkTests
 
     Private Shared Sub LinkLogBody()
         StartWithOptions()
-        Threading.Thread.Sleep(1000)
+        Assert.True(UdpBound())
         SendCommand(Command("31", GetPatient1))
         WaitUpload("orca/AHORAPI31.xml")
         Dim frmMain = WaitForm(Of Frm_Main)()
@@ -95,7 +95,7 @@ Public Class LinkTests
 
     Private Shared Sub OrcaNotRunningBody()
         StartWithOptions("opOrcaPortNo", "18009")
-        Threading.Thread.Sleep(1000)
+        Assert.True(UdpBound())
         SendCommand(Command("42", GetPatient1))
         Assert.Contains("<Api_Result type=""string"">11</Api_Result>", WaitUpload("orca/AHORAPI42.xml"))
     End Sub

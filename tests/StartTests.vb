@@ -1,5 +1,3 @@
-Imports System.Net.NetworkInformation
-
 ''' <summary>ObneBex's start, its tray menu and its version window.</summary>
 Public Class StartTests
 
@@ -23,7 +21,7 @@ Public Class StartTests
     Private Shared Sub SavedOptionsStartThePortLinkBody()
         SaveOptions()
         StartProgram("obnebex.exe")
-        Assert.True(WaitUntil(Function() IPGlobalProperties.GetIPGlobalProperties().GetActiveUdpListeners().Any(Function(ep) ep.Port = 12021)))
+        Assert.True(StubProcess.UdpBound())
     End Sub
 
     <Fact>

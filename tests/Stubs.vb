@@ -30,6 +30,11 @@ Public Class StubProcess
         End Try
     End Function
 
+    ''' <summary>True once ObneBex listens for AHIS commands on UDP port 12021.</summary>
+    Public Shared Function UdpBound() As Boolean
+        Return WaitUntil(Function() Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveUdpListeners().Any(Function(ep) ep.Port = 12021))
+    End Function
+
     ''' <summary>Sends one command to ObneBex the way AHIS does (stubs/ahis_send.py).</summary>
     Public Shared Sub SendCommand(ParamArray pairs() As String)
         Using sender = Process.Start(New ProcessStartInfo("python3", String.Join(" ", {Path.Combine(RepoPath("stubs"), "ahis_send.py")}.Concat(pairs.Select(Function(p) """" & p & """")))) With {.UseShellExecute = False})

@@ -54,7 +54,7 @@ Public Class LinkTests
         StartWithOptions("opBellatraSvrLinkMode", "1")
         Dim commandFile = Path.Combine(HomePath("Downloads"), "ORLINK2REQ_EXPAPICMD_2.txt")
         IO.File.WriteAllLines(commandFile, {
-            CommandLine(Command("21", GetPatient1)),
+            CommandLine(Command("21", GetPatient1)), "",
             CommandLine(Command("22", AcceptPatient2, "xmlpostdata=" & AcceptData, "opcmdtimmingsec=1"))}, Encoding.GetEncoding("shift_jis"))
         Assert.Contains("山田 太郎", WaitUpload("orca/AHORAPI21.xml"))
         Assert.Contains("<Acceptance_Id type=""string"">00001</Acceptance_Id>", WaitUpload("orca/AHORAPI22.xml"))

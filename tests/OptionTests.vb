@@ -37,6 +37,10 @@ Public Class OptionTests
              End Sub)
         OnUiLater(Sub() frmOption.Cmd_Ok.PerformClick())
         Assert.Equal("確認メッセージ: 設定を有効にするには今すぐプログラムを再起動する必要があります", AnswerMessage(DialogResult.OK))
+        ' The passwords are not kept as typed; ReloadAfterRestart reads them back.
+        Dim saved = Function(name As String) CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Obnebex", name, ""))
+        Assert.DoesNotContain("secret", saved("opOrcaAuthUserPasswd"))
+        Assert.DoesNotContain("keypass", saved("opOrcaCloudSslCertFilePasswd"))
     End Sub
 
     Private Shared Sub ReloadAfterRestart()

@@ -30,9 +30,9 @@ Public Class StubProcess
         End Try
     End Function
 
-    ''' <summary>True once ObneBex listens for AHIS commands on UDP port 12021.</summary>
+    ''' <summary>True once ObneBex listens for AHIS commands on UDP port 12021, on this machine only.</summary>
     Public Shared Function UdpBound() As Boolean
-        Return WaitUntil(Function() Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveUdpListeners().Any(Function(ep) ep.Port = 12021))
+        Return WaitUntil(Function() Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveUdpListeners().Any(Function(ep) ep.Port = 12021 AndAlso Net.IPAddress.IsLoopback(ep.Address)))
     End Function
 
     ''' <summary>Sends one command to ObneBex the way AHIS does (stubs/ahis_send.py).</summary>

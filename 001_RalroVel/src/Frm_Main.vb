@@ -160,9 +160,10 @@ ERR_HANDLER:
         Check_BellatraOrcaLinkTaskStatus = blnProcessStatus
         Exit Function
 
-' Reaching here leaves the result False, the same as not running.
+' Reaching here gives True, as if still running, so no file in use is overwritten.
 ERR_HANDLER:
         ' 異常終了時の戻り　 judge －> true:起動中 false:未起動
+        Check_BellatraOrcaLinkTaskStatus = True
     End Function
 
 End Class

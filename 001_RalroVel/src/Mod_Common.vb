@@ -26,10 +26,8 @@ Module Mod_Common
                 .Visible = False
             }
 
-            ' ShowDialog blocks while the form's Load runs the whole update.
+            ' ShowDialog blocks while the form's Load runs the whole update; Main then ends.
             frmMain.ShowDialog()
-
-            Application.Run()
         End If
         Exit Sub
 

@@ -157,6 +157,8 @@ errHandler:
         '-----------------------------------------------------------------------
 errHandler:
         ShowMsg_OnError(Err.Number, Err.Description, "(Cls_FuncFile)-[Download_File]")
+        If filStrmWrite IsNot Nothing Then filStrmWrite.Close()
+        If stDown IsNot Nothing Then stDown.Close()
         '-----------------------------------------------------------------------
     End Function
 

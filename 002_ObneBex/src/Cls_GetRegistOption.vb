@@ -1,3 +1,6 @@
+Imports System.Security.Cryptography
+Imports System.Text
+
 ''' <summary>
 ''' Maps option IDs to value names and reads them from HKEY_CURRENT_USER\Software\Obnebex.
 ''' </summary>
@@ -66,12 +69,38 @@ errHandler:
         Else
             rtVal = ""
         End If
+        If intOpID = tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_SCRT Or intOpID = tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE_SCRT Then
+            rtVal = Unprotect_OptionSecret(rtVal)
+        End If
         Return rtVal
         '=======================================================================
         Exit Function
         '-----------------------------------------------------------------------
 errHandler:
         '-----------------------------------------------------------------------
+    End Function
+
+    ''' <summary>
+    '''   パスワードを現在のユーザーだけが戻せる形にする（レジストリ保存用）
+    ''' </summary>
+    ''' <param name="strSecret">パスワード</param>
+    ''' <returns>保護したデータ(Base64)</returns>
+    Public Function Protect_OptionSecret(strSecret As String) As String
+        Dim bytData() As Byte = Encoding.UTF8.GetBytes(strSecret)
+        Return Convert.ToBase64String(ProtectedData.Protect(bytData, Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>
+    '''   保護したパスワードを戻す。保護せずに保存された値はそのまま返す
+    ''' </summary>
+    ''' <param name="strRegData">レジストリの値</param>
+    ''' <returns>パスワード</returns>
+    Private Function Unprotect_OptionSecret(strRegData As String) As String
+        Try
+            Return Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(strRegData), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            Return strRegData
+        End Try
     End Function
 
 End Class

@@ -706,6 +706,8 @@ PROC_ERR:
 
         '前処理
         Clear_ResponseXmlData()
+        intOwaApiGetErrCode = 0
+        strOwaApiGetErrMsg = ""
         ' With no resolver, DTDs and external entities in the reply are not fetched.
         xDoc.XmlResolver = Nothing
         xDoc.LoadXml(strApiXmlText)
@@ -1248,7 +1250,7 @@ PROC_ERR:
                                     End Select
                                     strAttributeBegine = "<" & strWriteItemName & " type=""string"">"
                                     strAttributeEnd = "</" & strWriteItemName & ">"
-                                    strXmlRecData2 &= strIndentB & strAttributeBegine & strWriteData & strAttributeEnd
+                                    strXmlRecData2 &= strIndentB & strAttributeBegine & System.Security.SecurityElement.Escape(strWriteData) & strAttributeEnd
 
                                 Next
                             End If

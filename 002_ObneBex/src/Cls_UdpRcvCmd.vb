@@ -99,8 +99,7 @@ Err_back:
         For intSetRcvCmdType = intMin_RcvCmdType To intMax_RcvCmdType
             strSetRcvCmdStr = Get_RcvCmdTypeToCmdStr(intSetRcvCmdType)
 
-            ' Undefined types come back as "{}", not "", so this test never skips anything, and
-            ' text containing "{}" matches type 1.
+            ' Undefined types come back as "", so only defined markers are searched for.
             If strSetRcvCmdStr <> "" Then
                 If InStr(strRcvStr, strSetRcvCmdStr, vbTextCompare) > 0 Then
                     intRtCmdCode = intSetRcvCmdType
@@ -135,7 +134,7 @@ err_back:
                 strRtRcvCmdStr = "orcaapi"
         End Select
         '
-        strRtRcvCmdStr = "{" & strRtRcvCmdStr & "}"
+        If strRtRcvCmdStr <> "" Then strRtRcvCmdStr = "{" & strRtRcvCmdStr & "}"
         '
         Return strRtRcvCmdStr
 Err_back:

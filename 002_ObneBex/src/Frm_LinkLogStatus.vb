@@ -291,7 +291,7 @@ LABEL_ERROR:
         '-- 処理日時の降順データを作成
         For ii = 0 To lngLogCount - 1
 
-            If ii > cnLLS_STATUS_LIST_LOGS_MAX_DATA_COUNT Then
+            If ii >= cnLLS_STATUS_LIST_LOGS_MAX_DATA_COUNT Then
                 Exit For
             End If
             With LogStatusListAry(ii)

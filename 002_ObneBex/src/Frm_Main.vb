@@ -317,7 +317,7 @@ chkStartWatchingOrcaEvents_Err:
         intWatchingDataApiSec = 0
         '
         intPORT = 12021 '受信用途ポート番号
-        objIpLocal = New System.Net.IPEndPoint(System.Net.IPAddress.Any, intPORT)
+        objIpLocal = New System.Net.IPEndPoint(System.Net.IPAddress.Loopback, intPORT)
         '
         With udtOrcaLinkOption.udtOrcaApiConfig
             intWatchingDataApiSec = .intOpApiEventWatchingSec
@@ -366,7 +366,9 @@ Start_udpReceiveClient_Err:
         bolManRcvCmdRunTmrStartFlag = True
         strManRcvCmdMsgText = strMsgBuff
         '
-        Call colCmdQueueEvents.Add(strManRcvCmdMsgText)
+        SyncLock colCmdQueueEvents
+            Call colCmdQueueEvents.Add(strManRcvCmdMsgText)
+        End SyncLock
         '
         Call udpSock.BeginReceive(AddressOf ReceiveCallback, udpSock)
         '
@@ -393,18 +395,20 @@ Start_udpReceiveClient_Err:
         '
         bolCmdContinueFlag = udtOrcaLinkOption.udtOrcaApiConfig.bolOpApiEventOpExNotCmdContinueFlag
         '
-        For intQueueIdx = colCmdQueueEvents.Count - 1 To 0 Step -1
-            '
-            mancmdKeyID = colCmdQueueEvents(intQueueIdx)
-            Call cmdRequestOrcaApi(mancmdKeyID)
-            '
-            Call colCmdQueueEvents.Remove(mancmdKeyID)
-            '
-            If bolCmdContinueFlag Then
-                Exit For
-            End If
-            '
-        Next
+        SyncLock colCmdQueueEvents
+            For intQueueIdx = colCmdQueueEvents.Count - 1 To 0 Step -1
+                '
+                mancmdKeyID = colCmdQueueEvents(intQueueIdx)
+                Call cmdRequestOrcaApi(mancmdKeyID)
+                '
+                Call colCmdQueueEvents.Remove(mancmdKeyID)
+                '
+                If bolCmdContinueFlag Then
+                    Exit For
+                End If
+                '
+            Next
+        End SyncLock
         '
 Tmr_UdpCmd_Tick_Err:
         '
@@ -565,6 +569,7 @@ tmrUpdCmdOld_Err:
         Exit Function
 cmdRequestOrcaApi_Err:
         '
+        If opLogIdx < clsOrcaLinkLogs.Get_LinkLogDataCount() Then clsOrcaLinkLogs.dtLog_ApiMethodStatus(opLogIdx) = eApiMethodStatus.WebApiError
         '
     End Function
 
@@ -728,16 +733,20 @@ Check_BellatraLinkFile_OrcaApiExpCmd_Err:
         strOpCmdStrTimming = ""
         intOpCmdTimming = 0
         '
-        For intExpCmdIdx = 0 To 98
+        For intExpCmdIdx = 0 To 99
             '
             strExpCmdStr = clsOrcaApiCmdFile(intExpCmdIdx)
-            If strExpCmdStr = "" Then
+            If strExpCmdStr Is Nothing Then
                 Exit For
+            End If
+            If strExpCmdStr = "" Then
+                Continue For
             End If
             '
             strOpCmdStr = strExpCmdStr
             strOpCmdStrTimming = clsUpdRcvCmd.Get_SetParamStr("opcmdtimmingsec", strOpCmdStr)
             '
+            intOpCmdTimming = 0
             If IsNumeric(strOpCmdStrTimming) Then
                 intOpCmdTimming = CInt(strOpCmdStrTimming)
             End If

@@ -318,8 +318,9 @@ L0:
     Private Sub Cmd_OpenFile_SslCertFile_Click(sender As Object, e As EventArgs) Handles Cmd_OpenFile_SslCertFile.Click
         On Error GoTo L0
 
-        ' Cancelling the dialog returns "", which clears any path already in the box.
-        Me.Txt_SslCertFile.Text = openFile_SelectFileName()
+        ' Cancelling the dialog returns "", which leaves any path already in the box.
+        Dim strFileName As String = openFile_SelectFileName()
+        If strFileName <> "" Then Me.Txt_SslCertFile.Text = strFileName
 
         Exit Sub
 L0:
@@ -371,8 +372,8 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' The checks run in screen order and stop at the first failure. A runtime error jumps to L0
-    ''' and returns the default, False, with no message.
+    ''' The checks run in screen order and stop at the first failure. A runtime error jumps to L0,
+    ''' shows its message and returns the default, False.
     ''' </summary>
     Private Function Check_InputData() As Boolean
         On Error GoTo L0
@@ -444,8 +445,8 @@ L0:
 
         If Not IsNumeric(Me.Txt_WatchingOrcaApiSec.Text) Then
             MsgBox("[更新データの監視間隔]が設定されていません", vbExclamation + vbOKOnly, "エラーメッセージ")
-            ' A value outside Integer range makes CInt raise an overflow. That falls to L0 and
-            ' returns False with no message.
+            ' A value outside Integer range makes CInt raise an overflow. That falls to L0, which
+            ' shows the error and returns False.
             Return False
         ElseIf CInt(Me.Txt_WatchingOrcaApiSec.Text) < 3 Then
             MsgBox("[更新データの監視間隔]に3秒以下の数値は設定できません", vbExclamation + vbOKOnly, "エラーメッセージ")
@@ -470,6 +471,7 @@ L0:
 
         Return True
 L0:
+        Call ShowMsg_OnError(Err.Number, Err.Description, "Check_InputData")
     End Function
 
     ''' <summary>
@@ -519,6 +521,7 @@ L0:
                 Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_SCRT
                     strKoumokuVal = Me.Txt_AuthUserPasswd.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaAuthUserPasswd = strKoumokuVal
+                    strKoumokuVal = clsGetRegOption.Protect_OptionSecret(strKoumokuVal)
                 Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_AUTH_FLG
                     ' Flags are stored as 1 or 0. Loading treats only a value of 1 as checked.
                     strKoumokuVal = IIf(Me.Chk_CloudSslAuthFlag.Checked, 1, 0)
@@ -543,6 +546,7 @@ L0:
                             .strSslAuthCertFilePasswd = ""
                         End If
                     End With
+                    strKoumokuVal = clsGetRegOption.Protect_OptionSecret(strKoumokuVal)
 
                 Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_PAT_NO_KETA
                     strKoumokuVal = Me.Txt_PaNoKeta.Text

@@ -294,13 +294,13 @@ ErrorHandler:
         Dim intOpCmdTimmingSec As Integer = 0
         Dim strBaseUrl As String = "http://"
 
-        For intCnt = 0 To cnOREXPCMDFILE_EXPORT_CMD_FILE_MAX_ROWS - 1
+        For intCnt = 0 To cnOREXPCMDFILE_EXPORT_CMD_FILE_MAX_ROWS
 
             strRowData = rstrCmdFileRowData(intCnt)
 
-            ' An unread slot is Nothing, which VB treats as equal to "", so the loop stops at the
-            ' end of the file data.
-            If strRowData = "" Then
+            ' An unread slot is Nothing, so the loop stops at the end of the file data. A blank
+            ' line is "" and only builds no address.
+            If strRowData Is Nothing Then
                 Exit For
             End If
             With clsUpdRcvCmd
@@ -322,6 +322,7 @@ ErrorHandler:
                 strOpCmdTimmingSec = .Get_SetParamStr("opcmdtimmingsec", strRowData)
 
                 '実行間隔(秒)
+                intOpCmdTimmingSec = 0
                 If IsNumeric(strOpCmdTimmingSec) Then
                     intOpCmdTimmingSec = CInt(strOpCmdTimmingSec)
                 End If
@@ -334,6 +335,7 @@ ErrorHandler:
                     Call Pause_Run(intOpCmdTimmingSec)
                 End If
 
+                strBaseUrl = "http://"
                 If InStr(1, strOrcaHost, "https://", vbTextCompare) > 0 Then
                     strBaseUrl = ""
                 End If

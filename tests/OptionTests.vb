@@ -46,6 +46,7 @@ Public Class OptionTests
     Private Shared Sub ReloadAfterRestart()
         StartProgram("obnebex.exe")
         Dim frmMain = WaitForm(Of Frm_Main)()
+        Assert.True(StubProcess.UdpBound())   ' the options are read before the port link starts
         With udtOrcaLinkOption
             Assert.Equal("http://127.0.0.1:18001/BELLATRA/|1|2024/04/01", .strBellatraSvrHostUrl & "|" & .intBellatraSvrLinkMode & "|" & .strLinkStartDate)
         End With

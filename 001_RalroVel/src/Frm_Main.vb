@@ -10,7 +10,7 @@ Public Class Frm_Main
     '　機能：起動時処理
     '　引数：sender     [I/ ]:システムパラメータ
     '     ：e          [I/ ]:システムパラメータ
-    'âF返値： 
+    '　返値： 
     '******************************************************************************
     Private Sub Frm_Main_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ' Any error here shows its message, then End stops the whole process at once.
@@ -34,7 +34,7 @@ ERR_HANDLER:
     '******************************************************************************
     '　機能：更新パッチのチェック処理
     '　引数：なし
-    'âF返値：なし
+    '　返値：なし
     '******************************************************************************
     Private Sub Check_PatchUpdate()
 
@@ -123,7 +123,7 @@ ERR_HANDLER:
     '******************************************************************************
     '　機能：ObneBexタスクのステイタスチェック
     '　引数：なし
-    'âF返値：プロセス起動ステイタス　　true:起動中 
+    '　返値：プロセス起動ステイタス　　true:起動中 
     '******************************************************************************
     Private Function Check_BellatraOrcaLinkTaskStatus() As Boolean
         Dim psCurrent() As Process

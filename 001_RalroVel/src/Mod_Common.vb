@@ -7,7 +7,7 @@ Module Mod_Common
     '******************************************************************************
     '　機能：メイン処理
     '　引数：なし
-    'âF返値：なし 
+    '　返値：なし 
     '******************************************************************************
     Public bellatraOrcaLinkPath As String = ""
 
@@ -44,7 +44,7 @@ ERR_HANDLER:
     '  引数：intErNo    [I/ ]:エラー番号
     '  　　：strErText  [I/ ]:エラーテキスト
     '  　　：strErrEvtName  [I/ ]:エラー発生場所
-    'âF返値：なし
+    '　返値：なし
     '******************************************************************************
     Public Function ShowMsg_OnError(intErNo As Integer, strErText As String, strErrEvtName As String) As Integer
         On Error GoTo ERR_HANDLER

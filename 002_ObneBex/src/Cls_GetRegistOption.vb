@@ -69,7 +69,7 @@ errHandler:
         Else
             rtVal = ""
         End If
-        If intOpID = tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_SCRT Or intOpID = tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE_SCRT Then
+        If intOpID = tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_SCRT Or intOpID = tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE_SCRT Then
             rtVal = Unprotect_OptionSecret(rtVal)
         End If
         Return rtVal

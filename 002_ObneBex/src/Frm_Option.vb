@@ -198,24 +198,24 @@ L0:
         For i = 1 To 100    '規定数
             strRegVal = clsGetRegOption.Get_OptionItemRegData(i)
             Select Case i
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_BELLATRA_HOST_URL
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_HOST_URL
                     ' An empty URL is prefilled with the scheme so the user only has to type the
                     ' rest.
                     If strRegVal = "" Then
                         strRegVal = "https://"
                     End If
                     Me.Txt_BellatraSvrHostUrl.Text = strRegVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_BELLATRA_LINK_MODE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_LINK_MODE
                     If IsNumeric(strRegVal) Then
                         Me.Cmb_BellatraLinkMode.SelectedValue = strRegVal
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_OPERA_TYPE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_OPERA_TYPE
                     If IsNumeric(strRegVal) Then
                         Me.Cmb_OrcaOperationType.SelectedValue = strRegVal
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_LINKSTARTDATE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_LINKSTARTDATE
                     With udtOrcaLinkOption
                         If IsDate(strRegVal) Then
                             .strLinkStartDate = CStr(strRegVal)
@@ -227,21 +227,21 @@ L0:
                         End If
                     End With
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_SERV_ADDRESS
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_SERV_ADDRESS
                     Me.Txt_OrcaSvrAddress.Text = strRegVal
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_PORT_NO
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PORT_NO
                     Me.Txt_PortNo.Text = strRegVal
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_NAME
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_NAME
                     Me.Txt_AuthUserName.Text = strRegVal
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_SCRT
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_SCRT
                     Me.Txt_AuthUserPasswd.Text = strRegVal
 
                 ' The cert file and password cases below read Chk_CloudSslAuthFlag.Checked. They
                 ' only load their values if this flag's id comes before theirs in the loop.
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_AUTH_FLG
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_AUTH_FLG
                     If IsNumeric(strRegVal) Then
                         bolRegVal = IIf(CInt(strRegVal) = 1, True, False)
                     Else
@@ -250,17 +250,17 @@ L0:
                     Me.Chk_CloudSslAuthFlag.Checked = bolRegVal
                     Call ChkedOnOff_CloudSslAuth()
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE
                     If Me.Chk_CloudSslAuthFlag.Checked = True Then
                         Me.Txt_SslCertFile.Text = strRegVal
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE_SCRT
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE_SCRT
                     If Me.Chk_CloudSslAuthFlag.Checked = True Then
                         Me.Txt_SslCertFilePasswd.Text = strRegVal
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_PAT_NO_KETA
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PAT_NO_KETA
                     If IsNumeric(strRegVal) Then
                         Me.Txt_PaNoKeta.Text = strRegVal
                     Else
@@ -269,7 +269,7 @@ L0:
                         Me.Txt_PaNoKeta.Text = 5
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUT_LINK_MODE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUT_LINK_MODE
                     If IsNumeric(strRegVal) Then
                         bolRegVal = IIf(CInt(strRegVal) = 1, True, False)
                     Else
@@ -277,28 +277,28 @@ L0:
                     End If
                     Me.Chk_OpAct_LinkGetPatient.Checked = bolRegVal
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_API_LINK_STEP
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_LINK_STEP
                     If IsNumeric(strRegVal) Then
                         Me.Txt_WatchingOrcaApiSec.Text = strRegVal
                     Else
                         Me.Txt_WatchingOrcaApiSec.Text = 10
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC
                     If IsNumeric(strRegVal) Then
                         Me.Txt_TimeoutSec.Text = strRegVal
                     Else
                         Me.Txt_TimeoutSec.Text = 30
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP
                     If IsNumeric(strRegVal) Then
                         Me.Txt_ApiEventWatchingSec.Text = strRegVal
                     Else
                         Me.Txt_ApiEventWatchingSec.Text = 1
                     End If
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD
                     If IsNumeric(strRegVal) Then
                         bolRegVal = IIf(CInt(strRegVal) = 1, True, False)
                     Else
@@ -494,41 +494,41 @@ L0:
         ' through Get_OptionItemIdToRegValName.
         For i = 1 To 100    '規定数
             Select Case i
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_BELLATRA_HOST_URL
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_HOST_URL
                     strKoumokuVal = Me.Txt_BellatraSvrHostUrl.Text
                     udtOrcaLinkOption.strBellatraSvrHostUrl = strKoumokuVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_BELLATRA_LINK_MODE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_LINK_MODE
                     strKoumokuVal = Me.Cmb_BellatraLinkMode.SelectedValue
                     udtOrcaLinkOption.intBellatraSvrLinkMode = CInt(strKoumokuVal)
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_OPERA_TYPE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_OPERA_TYPE
                     strKoumokuVal = Me.Cmb_OrcaOperationType.SelectedValue
                     udtOrcaLinkOption.udtOrcaApiConfig.intOrcaOperationType = CInt(strKoumokuVal)
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_LINKSTARTDATE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_LINKSTARTDATE
                     ' The round trip through Date.Parse and Format keeps only the day and drops
                     ' the time of day. This matches the "yyyy/MM/dd" form that loading expects.
                     strKoumokuVal = Me.Dat_LinkStartDate.Value
                     strKoumokuVal = Format(Date.Parse(strKoumokuVal), "yyyy/MM/dd")
                     udtOrcaLinkOption.strLinkStartDate = strKoumokuVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_SERV_ADDRESS
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_SERV_ADDRESS
                     strKoumokuVal = Me.Txt_OrcaSvrAddress.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaSvrAddress = strKoumokuVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_PORT_NO
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PORT_NO
                     strKoumokuVal = Me.Txt_PortNo.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaPortNo = strKoumokuVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_NAME
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_NAME
                     strKoumokuVal = Me.Txt_AuthUserName.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaAuthUserName = strKoumokuVal
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUTH_USER_SCRT
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_SCRT
                     strKoumokuVal = Me.Txt_AuthUserPasswd.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaAuthUserPasswd = strKoumokuVal
                     strKoumokuVal = clsGetRegOption.Protect_OptionSecret(strKoumokuVal)
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_AUTH_FLG
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_AUTH_FLG
                     ' Flags are stored as 1 or 0. Loading treats only a value of 1 as checked.
                     strKoumokuVal = IIf(Me.Chk_CloudSslAuthFlag.Checked, 1, 0)
                     udtOrcaLinkOption.udtOrcaApiConfig.bolSslAuthMode = Me.Chk_CloudSslAuthFlag.Checked
                 ' The registry keeps the typed path even when the flag is off. Only the copy in
                 ' memory is cleared.
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE
                     strKoumokuVal = Me.Txt_SslCertFile.Text
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If Me.Chk_CloudSslAuthFlag.Checked = True Then
@@ -537,7 +537,7 @@ L0:
                             .strSslAuthCertFileName = ""
                         End If
                     End With
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_SSL_CERT_FILE_SCRT
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE_SCRT
                     strKoumokuVal = Me.Txt_SslCertFilePasswd.Text
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If Me.Chk_CloudSslAuthFlag.Checked = True Then
@@ -548,27 +548,27 @@ L0:
                     End With
                     strKoumokuVal = clsGetRegOption.Protect_OptionSecret(strKoumokuVal)
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OTP_ORCA_PAT_NO_KETA
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PAT_NO_KETA
                     strKoumokuVal = Me.Txt_PaNoKeta.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.intOrcaPaNoKeta = CInt(strKoumokuVal)
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_AUT_LINK_MODE
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUT_LINK_MODE
                     strKoumokuVal = IIf(Me.Chk_OpAct_LinkGetPatient.Checked, 1, 0)
                     udtOrcaLinkOption.udtOrcaApiConfig.bolOpLinkGetPatientFlag = Me.Chk_OpAct_LinkGetPatient.Checked
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_API_LINK_STEP
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_LINK_STEP
                     strKoumokuVal = Me.Txt_WatchingOrcaApiSec.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.intWatchingDataApiSec = CInt(strKoumokuVal)
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC
                     strKoumokuVal = Me.Txt_TimeoutSec.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.intApiTimeoutSec = CInt(strKoumokuVal)
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP
                     strKoumokuVal = Me.Txt_ApiEventWatchingSec.Text
                     udtOrcaLinkOption.udtOrcaApiConfig.intOpApiEventWatchingSec = CInt(strKoumokuVal)
 
-                Case tpORCA_REG_OPITON_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD
                     strKoumokuVal = IIf(Me.Chk_ApiEventOpExNotCmdContinue.Checked, 1, 0)
                     udtOrcaLinkOption.udtOrcaApiConfig.bolOpApiEventOpExNotCmdContinueFlag = Me.Chk_ApiEventOpExNotCmdContinue.Checked
 

@@ -17,19 +17,19 @@ Module Obnebex_Idx
     End Enum
 
     '-- オプションID (Cls_GetRegistOption.Get_OptionItemIdToRegValName の登録データ名と対応)
-    Public Enum tpORCA_REG_OPITON_ITEM_ID As Integer
+    Public Enum tpORCA_REG_OPTION_ITEM_ID As Integer
         OPT_BELLATRA_HOST_URL = 11              '-- opBellatraSvrHostUrl
         OPT_BELLATRA_LINK_MODE = 12             '-- opBellatraSvrLinkMode
-        OTP_ORCA_LINKSTARTDATE = 60             '-- opOrcaLinkStartDate
+        OPT_ORCA_LINKSTARTDATE = 60             '-- opOrcaLinkStartDate
         OPT_ORCA_OPERA_TYPE = 61                '-- opOrcaOperationType
-        OTP_ORCA_SERV_ADDRESS = 62              '-- opOrcaSvrAddress
-        OTP_ORCA_PORT_NO = 63                   '-- opOrcaPortNo
+        OPT_ORCA_SERV_ADDRESS = 62              '-- opOrcaSvrAddress
+        OPT_ORCA_PORT_NO = 63                   '-- opOrcaPortNo
         OPT_AUTH_USER_NAME = 64                 '-- opOrcaAuthUserName
         OPT_AUTH_USER_SCRT = 65                 '-- opOrcaAuthUserPasswd
         OPT_SSL_AUTH_FLG = 71                   '-- opOrcaCloudSslAuthMode
         OPT_SSL_CERT_FILE = 72                  '-- opOrcaCloudSslCertFileName
         OPT_SSL_CERT_FILE_SCRT = 73             '-- opOrcaCloudSslCertFilePasswd
-        OTP_ORCA_PAT_NO_KETA = 76               '-- opOrcaPaNoKeta
+        OPT_ORCA_PAT_NO_KETA = 76               '-- opOrcaPaNoKeta
         OPT_AUT_LINK_MODE = 81                  '-- opOrcaOptionLinkGetPatient
         OPT_ORCA_API_LINK_STEP = 90             '-- opOrcaOptionWatchingDataApiSec
         OPT_ORCA_API_TIMEOUT_SEC = 91           '-- opOrcaOptionApiTimeoutSec

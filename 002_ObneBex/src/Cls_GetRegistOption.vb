@@ -17,23 +17,23 @@ Public Class Cls_GetRegistOption
         Dim strRegVal As String = ""
         ' IDs not listed, including gaps such as 13 or 66, return "".
         Select Case intOpID
-            Case 11 : strRegVal = "opBellatraSvrHostUrl" '❒AHISクラウド用リンクサーバー設定
-            Case 12 : strRegVal = "opBellatraSvrLinkMode" '❒AHISへの連携種別
-            Case 60 : strRegVal = "opOrcaLinkStartDate" '☆ORCAへの連携起点の日付
-            Case 61 : strRegVal = "opOrcaOperationType" '☆ORCA運用種別
-            Case 62 : strRegVal = "opOrcaSvrAddress" '☆ORCA運用 HOSTサーバーアドレス
-            Case 63 : strRegVal = "opOrcaPortNo" '☆ORCA運用 ポート番号
-            Case 64 : strRegVal = "opOrcaAuthUserName" '☆ORCA運用 クラウドログイン ユーザー名
-            Case 65 : strRegVal = "opOrcaAuthUserPasswd" '☆ORCA運用 クラウドログイン　パスワード
-            Case 71 : strRegVal = "opOrcaCloudSslAuthMode" '☆ORCAクラウド　クライアント証明書連携モード
-            Case 72 : strRegVal = "opOrcaCloudSslCertFileName" '☆ORCAクラウド ssl連携 証明書ファイル名
-            Case 73 : strRegVal = "opOrcaCloudSslCertFilePasswd" '☆ORCAクラウド ssl連携 証明書パスワード
-            Case 76 : strRegVal = "opOrcaPaNoKeta" '☆ORCA患者番号ケタ数
-            Case 81 : strRegVal = "opOrcaOptionLinkGetPatient" '☆ORCAオプション　新規連携時には保険者コンボ値を有効にする
-            Case 90 : strRegVal = "opOrcaOptionWatchingDataApiSec" '☆ORCA　データイベント監視API　自動実行時間(秒）
-            Case 91 : strRegVal = "opOrcaOptionApiTimeoutSec" '☆ORCA　API接続タイムアウト(秒）
-            Case 92 : strRegVal = "opOrcaOptionApiEventWatchingSec" '☆ORCA　データイベント監視API　ポーリング時間(秒)
-            Case 93 : strRegVal = "opOrcaOptionApiEventNotCmdContinue" '☆ORCA　データイベント処理無しの場合に削除せず再検索化
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_HOST_URL : strRegVal = "opBellatraSvrHostUrl" '❒AHISクラウド用リンクサーバー設定
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_LINK_MODE : strRegVal = "opBellatraSvrLinkMode" '❒AHISへの連携種別
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_LINKSTARTDATE : strRegVal = "opOrcaLinkStartDate" '☆ORCAへの連携起点の日付
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_OPERA_TYPE : strRegVal = "opOrcaOperationType" '☆ORCA運用種別
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_SERV_ADDRESS : strRegVal = "opOrcaSvrAddress" '☆ORCA運用 HOSTサーバーアドレス
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PORT_NO : strRegVal = "opOrcaPortNo" '☆ORCA運用 ポート番号
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_NAME : strRegVal = "opOrcaAuthUserName" '☆ORCA運用 クラウドログイン ユーザー名
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_SCRT : strRegVal = "opOrcaAuthUserPasswd" '☆ORCA運用 クラウドログイン　パスワード
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_AUTH_FLG : strRegVal = "opOrcaCloudSslAuthMode" '☆ORCAクラウド　クライアント証明書連携モード
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE : strRegVal = "opOrcaCloudSslCertFileName" '☆ORCAクラウド ssl連携 証明書ファイル名
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE_SCRT : strRegVal = "opOrcaCloudSslCertFilePasswd" '☆ORCAクラウド ssl連携 証明書パスワード
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PAT_NO_KETA : strRegVal = "opOrcaPaNoKeta" '☆ORCA患者番号ケタ数
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUT_LINK_MODE : strRegVal = "opOrcaOptionLinkGetPatient" '☆ORCAオプション　新規連携時には保険者コンボ値を有効にする
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_LINK_STEP : strRegVal = "opOrcaOptionWatchingDataApiSec" '☆ORCA　データイベント監視API　自動実行時間(秒）
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC : strRegVal = "opOrcaOptionApiTimeoutSec" '☆ORCA　API接続タイムアウト(秒）
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP : strRegVal = "opOrcaOptionApiEventWatchingSec" '☆ORCA　データイベント監視API　ポーリング時間(秒)
+            Case tpORCA_REG_OPTION_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD : strRegVal = "opOrcaOptionApiEventNotCmdContinue" '☆ORCA　データイベント処理無しの場合に削除せず再検索化
         End Select
 
         Return strRegVal

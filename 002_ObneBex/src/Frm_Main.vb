@@ -136,9 +136,9 @@ startLink_Err:
             '
             Select Case intOptIdx
                 '
-                Case 11
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_HOST_URL
                     udtOrcaLinkOption.strBellatraSvrHostUrl = strBuffData
-                Case 12
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_BELLATRA_LINK_MODE
                     With udtOrcaLinkOption
                         If IsNumeric(strBuffData) Then
                             .intBellatraSvrLinkMode = CInt(strBuffData)
@@ -147,13 +147,13 @@ startLink_Err:
                         End If
                     End With
                     '
-                Case 61
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_OPERA_TYPE
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .intOrcaOperationType = CInt(strBuffData)
                         End If
                     End With
-                Case 60
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_LINKSTARTDATE
                     With udtOrcaLinkOption
                         If IsDate(strBuffData) Then
                             .strLinkStartDate = strBuffData
@@ -161,16 +161,16 @@ startLink_Err:
                             .strLinkStartDate = Format(Now, "yyyy/MM/dd")
                         End If
                     End With
-                Case 62
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_SERV_ADDRESS
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaSvrAddress = strBuffData
-                Case 63
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PORT_NO
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaPortNo = strBuffData
-                Case 64
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_NAME
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaAuthUserName = strBuffData
-                Case 65
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUTH_USER_SCRT
                     udtOrcaLinkOption.udtOrcaApiConfig.strOrcaAuthUserPasswd = strBuffData
                     '
-                Case 71
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_AUTH_FLG
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .bolSslAuthMode = IIf(CInt(strBuffData) = 1, True, False)
@@ -178,20 +178,20 @@ startLink_Err:
                             .bolSslAuthMode = False
                         End If
                     End With
-                Case 72
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If .bolSslAuthMode Then
                             .strSslAuthCertFileName = strBuffData
                         End If
                     End With
-                Case 73
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_SSL_CERT_FILE_SCRT
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If .bolSslAuthMode Then
                             .strSslAuthCertFilePasswd = strBuffData
                         End If
                     End With
                     '
-                Case 76
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_PAT_NO_KETA
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .intOrcaPaNoKeta = CInt(strBuffData)
@@ -200,7 +200,7 @@ startLink_Err:
                         End If
                     End With
                     '
-                Case 81
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_AUT_LINK_MODE
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .bolOpLinkGetPatientFlag = IIf(CInt(strBuffData) = 1, True, False)
@@ -209,7 +209,7 @@ startLink_Err:
                         End If
                     End With
                     '
-                Case 90
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_LINK_STEP
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .intWatchingDataApiSec = CInt(strBuffData)
@@ -217,7 +217,7 @@ startLink_Err:
                             .intWatchingDataApiSec = 10
                         End If
                     End With
-                Case 91
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_API_TIMEOUT_SEC
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .intApiTimeoutSec = CInt(strBuffData)
@@ -225,7 +225,7 @@ startLink_Err:
                             .intApiTimeoutSec = 30
                         End If
                     End With
-                Case 92
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_WATCHING_BELLATRA_EVENT_STEP
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .intOpApiEventWatchingSec = CInt(strBuffData)
@@ -233,7 +233,7 @@ startLink_Err:
                             .intOpApiEventWatchingSec = 1
                         End If
                     End With
-                Case 93
+                Case tpORCA_REG_OPTION_ITEM_ID.OPT_EVENT_API_CALL_EXNOT_CMD
                     With udtOrcaLinkOption.udtOrcaApiConfig
                         If IsNumeric(strBuffData) Then
                             .bolOpApiEventOpExNotCmdContinueFlag = IIf(CInt(strBuffData) = 1, True, False)

@@ -322,7 +322,7 @@ LABEL_ERROR:
 
                 If intOrcaApiResultCode <> 0 Then
                     strLogErrMsgText = strOrcaApiResultMsg
-                    intLogApiMethod = 9
+                    intLogApiMethod = eApiMethodStatus.WebApiError
                 End If
 
                 strPaNo = .dtResponseXml_ItemData(101)
@@ -332,11 +332,11 @@ LABEL_ERROR:
             '-- ステータス毎の表示色とエラーメッセージを設定
             ColorBgLogStatus = Color.White
             Select Case intLogApiMethod
-                Case 2
+                Case eApiMethodStatus.WebApiFinish
                     ColorBgLogStatus = Color.LightGray
-                Case 1
+                Case eApiMethodStatus.WebApiInProc
                     ColorBgLogStatus = Color.LightPink
-                Case 9
+                Case eApiMethodStatus.WebApiError
                     ColorBgLogStatus = Color.LightYellow
             End Select
 
@@ -351,10 +351,10 @@ LABEL_ERROR:
             Else
                 '-- ログメッセージの形式を作成
                 Select Case intLogApiMethod
-                    Case 2
+                    Case eApiMethodStatus.WebApiFinish
                         strLogMessage = strLogMessage & " " & strApiRecResultMessage
 
-                    Case 9
+                    Case eApiMethodStatus.WebApiError
                         strLogMessage = strLogMessage & " " & strLogErrMsgText
 
                 End Select

@@ -500,7 +500,7 @@ tmrUpdCmdOld_Err:
             opLogIdx = .Get_NewLogIdx()
             '
             clsOrcaLinkLogs(opLogIdx) = 6
-            .dtLog_ApiMethodStatus(opLogIdx) = 0
+            .dtLog_ApiMethodStatus(opLogIdx) = eApiMethodStatus.WebApiStandBy
             .dtLog_ApiReqType(opLogIdx) = apireqtype
             .dtLog_ApiMethod(opLogIdx) = apimethod
             .dtLog_ApiCmdUrl(opLogIdx) = apicmdurl

@@ -80,7 +80,7 @@ Tmr_WatchingOrcaEvents_Tick_Err:
             opLogIdx = .Get_NewLogIdx()
             '
             clsOrcaLinkLogs(opLogIdx) = 2
-            .dtLog_ApiMethodStatus(opLogIdx) = 0
+            .dtLog_ApiMethodStatus(opLogIdx) = eApiMethodStatus.WebApiStandBy
             .dtLog_ApiReqType(opLogIdx) = cnREQ_TYPE_PATIENT_LIST
             .dtLog_ApiMethod(opLogIdx) = "POST"
             .dtLog_ApiCmdUrl(opLogIdx) = apiCmdUrl

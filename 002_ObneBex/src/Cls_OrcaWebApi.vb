@@ -109,7 +109,7 @@ Public Class Cls_OrcaWebApi
 
     Private Structure tpORWEBAPI_RESPONSE_XML_DATA
         Dim udtItemData() As tpORWEBAPI_XML_ITEM_DATA
-        Dim udtHoeknInfoData() As tpORWEBAPI_HOKEN_INFO_DATA
+        Dim udtHokenInfoData() As tpORWEBAPI_HOKEN_INFO_DATA
     End Structure
 
     Private Structure tpORWEBAPI_SYOKU_DATA
@@ -287,7 +287,7 @@ PROC_ERR:
         On Error GoTo PROC_ERR
         With udtOrwebapiResponseXml
             ReDim .udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
-            ReDim .udtHoeknInfoData(cnORWEBAPI_HEALTH_INSURANCE_INFO_MAX_COUNT)
+            ReDim .udtHokenInfoData(cnORWEBAPI_HEALTH_INSURANCE_INFO_MAX_COUNT)
         End With
 PROC_ERR:
     End Sub
@@ -890,9 +890,9 @@ PROC_ERR:
 
         ' Slots 0-20 are recreated, and slots 1-20 get fresh item arrays, so nothing from an
         ' earlier reply or an earlier Patient_Information remains. Slot 0 is never filled.
-        ReDim udtOrwebapiResponseXml.udtHoeknInfoData(cnORWEBAPI_HEALTH_INSURANCE_INFO_MAX_COUNT)
+        ReDim udtOrwebapiResponseXml.udtHokenInfoData(cnORWEBAPI_HEALTH_INSURANCE_INFO_MAX_COUNT)
         For intLoop = 1 To cnORWEBAPI_HEALTH_INSURANCE_INFO_MAX_COUNT
-            ReDim udtOrwebapiResponseXml.udtHoeknInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
+            ReDim udtOrwebapiResponseXml.udtHokenInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
         Next
         xNodeA = xPaHealthInfo.GetElementsByTagName("HealthInsurance_Information")
         If xNodeA.Count = 0 Then
@@ -920,7 +920,7 @@ PROC_ERR:
                 intOwaGetKohInfSeihoSetKohNo = 0
                 intOwaExHknCombiNoOkikaeHknNo = 0
                 For Each patInsuranceInfo As XmlElement In xNodeB
-                    ReDim udtOrwebapiResponseXml.udtHoeknInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
+                    ReDim udtOrwebapiResponseXml.udtHokenInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
                     strKouhiFutanSeizenKbn = ""
                     For intLoop2 = 1 To intHealthInfoCount
                         Select Case intLoop2
@@ -966,7 +966,7 @@ PROC_ERR:
                         selNode = Nothing
                         ' Values are stored under the response id (151-165), not the item id, so
                         ' readers index a slot with 151-165.
-                        udtOrwebapiResponseXml.udtHoeknInfoData(intLoop).udtItemData(intApiRespDataName).strItemData = strGetData
+                        udtOrwebapiResponseXml.udtHokenInfoData(intLoop).udtItemData(intApiRespDataName).strItemData = strGetData
                         ' Response id 152 is InsuranceProvider_Class (item 52).
                         If intApiRespDataName = 152 Then
                             '負担区分を退避
@@ -998,7 +998,7 @@ PROC_ERR:
                                 ' only condition is that the "012" flag was set after its last
                                 ' reset at the start of the current HealthInsurance_Information
                                 ' element.
-                                .udtHoeknInfoData(intSeihoOkikaeMSDrCodeHknNo).udtKouhiInfoData(1) = .udtHoeknInfoData(intOwaGetKohInfSeihoSetHknNo).udtKouhiInfoData(intOwaGetKohInfSeihoSetKohNo)
+                                .udtHokenInfoData(intSeihoOkikaeMSDrCodeHknNo).udtKouhiInfoData(1) = .udtHokenInfoData(intOwaGetKohInfSeihoSetHknNo).udtKouhiInfoData(intOwaGetKohInfSeihoSetKohNo)
                             End With
                             ' Clearing the flag means each "012" entry is copied at most once. A
                             ' later "012" entry sets the flag again and triggers a new copy.
@@ -1032,7 +1032,7 @@ PROC_ERR:
         Dim intKouhiInfoCount As Integer = 0
         ' The slot's entries 0-3 are recreated on every call. Entry 0 stays without an item array,
         ' and entries are filled from 1.
-        With udtOrwebapiResponseXml.udtHoeknInfoData(intHknCombiNo)
+        With udtOrwebapiResponseXml.udtHokenInfoData(intHknCombiNo)
             ReDim .udtKouhiInfoData(cnORWEBAPI_PUBLIC_INSURANCE_INFO_MAX_COUNT)
             For intLoop = 1 To cnORWEBAPI_PUBLIC_INSURANCE_INFO_MAX_COUNT
                 ReDim .udtKouhiInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
@@ -1055,7 +1055,7 @@ PROC_ERR:
                 Exit For
 
             Else
-                ReDim udtOrwebapiResponseXml.udtHoeknInfoData(intHknCombiNo).udtKouhiInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
+                ReDim udtOrwebapiResponseXml.udtHokenInfoData(intHknCombiNo).udtKouhiInfoData(intLoop).udtItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
                 For Each patInsuranceInfo As XmlElement In xNodeB
                     For intLoop2 = 1 To intPubInsuInfoCount
                         Select Case intLoop2
@@ -1085,7 +1085,7 @@ PROC_ERR:
                             strGetData = ""
                         End If
                         selNode = Nothing
-                        udtOrwebapiResponseXml.udtHoeknInfoData(intHknCombiNo).udtKouhiInfoData(intLoop).udtItemData(intApiRespDataName).strItemData = strGetData
+                        udtOrwebapiResponseXml.udtHokenInfoData(intHknCombiNo).udtKouhiInfoData(intLoop).udtItemData(intApiRespDataName).strItemData = strGetData
                         If intApiRespDataName = 170 Then
                             ' A public class of "012" records this slot and entry in the class
                             ' fields. The health-insurance loop later copies that entry into the

@@ -11,7 +11,7 @@ Public Class Frm_Main
     '
     Private clsFuncChar As Cls_FuncChar
     Private clsGetRegOption As Cls_GetRegistOption
-    Private clsUpdRcvCmd As Cls_UdpRcvCmd
+    Private clsUdpRcvCmd As Cls_UdpRcvCmd
     Private clsReqOrcaApi As Cls_RequestOrcaApi
     Private clsOrcaWebApi As Cls_OrcaWebApi
     Private clsOrcaApiCmdFile As Cls_OrcaApiExpCmdFile
@@ -28,7 +28,7 @@ Public Class Frm_Main
         '
         clsFuncChar = New Cls_FuncChar
         clsGetRegOption = New Cls_GetRegistOption
-        clsUpdRcvCmd = New Cls_UdpRcvCmd
+        clsUdpRcvCmd = New Cls_UdpRcvCmd
         clsReqOrcaApi = New Cls_RequestOrcaApi
         clsOrcaWebApi = New Cls_OrcaWebApi
         clsOrcaApiCmdFile = New Cls_OrcaApiExpCmdFile
@@ -415,9 +415,9 @@ Tmr_UdpCmd_Tick_Err:
         '
     End Sub
 
-    Private Sub tmrUpdCmdOld()
+    Private Sub tmrUdpCmdOld()
         '
-        On Error GoTo tmrUpdCmdOld_Err
+        On Error GoTo tmrUdpCmdOld_Err
         '
         Dim rcvCmdstr As String
         '
@@ -427,11 +427,11 @@ Tmr_UdpCmd_Tick_Err:
         If bolManRcvCmdRunTmrStartFlag Then
             bolManRcvCmdRunTmrStartFlag = False
             rcvCmdstr = strManRcvCmdMsgText
-            Call clsUpdRcvCmd.cmdLinkUdpClient_Receive(rcvCmdstr)
+            Call clsUdpRcvCmd.cmdLinkUdpClient_Receive(rcvCmdstr)
         End If
         '
         Exit Sub
-tmrUpdCmdOld_Err:
+tmrUdpCmdOld_Err:
         '
         '
     End Sub
@@ -479,7 +479,7 @@ tmrUpdCmdOld_Err:
             '
         End With
         '
-        With clsUpdRcvCmd
+        With clsUdpRcvCmd
             taskueqid = .Get_SetParamStr("taskueqid", strRcvStr)
             apireqtype = .Get_SetParamStr("apireqtype", strRcvStr)
             apimethod = .Get_SetParamStr("apimethod", strRcvStr)
@@ -744,7 +744,7 @@ Check_BellatraLinkFile_OrcaApiExpCmd_Err:
             End If
             '
             strOpCmdStr = strExpCmdStr
-            strOpCmdStrTimming = clsUpdRcvCmd.Get_SetParamStr("opcmdtimmingsec", strOpCmdStr)
+            strOpCmdStrTimming = clsUdpRcvCmd.Get_SetParamStr("opcmdtimmingsec", strOpCmdStr)
             '
             intOpCmdTimming = 0
             If IsNumeric(strOpCmdStrTimming) Then

@@ -28,7 +28,7 @@ Public Class Cls_OrcaApiExpCmdFile
     Private rstrFileColValue() As String 'ファイルの項目(セル値)
     Private clsFuncFile As New Cls_FuncFile
     Private clsFuncChar As New Cls_FuncChar
-    Private clsUpdRcvCmd As New Cls_UdpRcvCmd
+    Private clsUdpRcvCmd As New Cls_UdpRcvCmd
     Private udtOrapiexpcmdApiCmdParam() As tpORAPIEXPCMD_API_CMD_DATA
     '-----------------------------------------------------------------------
     '機能:外部ジョブデータ ORCA API森へ渡すコマンド,IFENC.COM(OSごと)のロード
@@ -303,7 +303,7 @@ ErrorHandler:
             If strRowData Is Nothing Then
                 Exit For
             End If
-            With clsUpdRcvCmd
+            With clsUdpRcvCmd
                 strSvrHostUrl = .Get_SetParamStr("svrhosturl", strRowData)
                 .Get_SetParamStr("taskueqid", strRowData)
                 strOrcaHost = .Get_SetParamStr("orcahost", strRowData)

@@ -127,11 +127,7 @@ Public Class Cls_OrcaWebApi
     Private Structure tpORWEBAPI_XML_SET_RECORD_DATA
         Dim strSetRecordKeyNo As String
         Dim strSetRecordName As String
-        ''' <summary>
-        ''' Declared String although it holds a tag type, so values are converted with CInt when
-        ''' read.
-        ''' </summary>
-        Dim intRecordTagType As String
+        Dim intRecordTagType As Integer
         Dim intSetDataNo As Integer
     End Structure
     '--------------------------------------------------------------------------------------------
@@ -576,10 +572,7 @@ PROC_ERR:
             Case 105
                 intXmlItemId = 5
             Case 110
-                ' This id and id 160 depend on the ADL constants. Their values, 10 and 60, are the
-                ' items Address_ZipCode and HealthInsuredPerson_WholeName, so changing either
-                ' constant changes which tag is read.
-                intXmlItemId = cnORWEBAPI_ADL_INFO_ADL_MAX_COUNT
+                intXmlItemId = 10
             Case 111
                 intXmlItemId = 11
             Case 112
@@ -609,7 +602,7 @@ PROC_ERR:
             Case 159
                 intXmlItemId = 59
             Case 160
-                intXmlItemId = cnORWEBAPI_ADL_INFO_MEDICAL_MAX_COUNT
+                intXmlItemId = 60
             Case 161
                 intXmlItemId = 61
             Case 162
@@ -1119,7 +1112,7 @@ PROC_ERR:
         Dim strLoadRecData As String = ""
         Dim intSetRecNo As Integer = 0
         Dim strRecTabIndent As String = ""
-        Dim intSetRecTabIndent As Integer = 0
+        Dim intSetRecTagType As Integer = 0
         Dim strWriteZokusei As String = ""
         Dim strZokuseiName As String = ""
         Dim intLoadItemId As Integer = 0
@@ -1158,7 +1151,7 @@ PROC_ERR:
                 Else
                     Dim strPostRecordKeyNo As String = .strRecordKeyNo
                     strZokuseiName = .strRecordName
-                    intSetRecTabIndent = .intTagType
+                    intSetRecTagType = .intTagType
                     intSetDataNo = .intSetDataNo
                     ' Each level of the key adds three characters ("-nn"), so the length gives the
                     ' depth: "01" is 1 tab, "01-02" 2 tabs, "01-02-01" 3 tabs. A length not listed
@@ -1258,9 +1251,9 @@ PROC_ERR:
                             ' output.
                             udtOrwebapiPostXmlData(intSetRecNo).strRecordData = strXmlRecData2
                             strXmlRecData &= strXmlRecData2
-                            ' 2 is rcttOPEN_CLOSE, which closes the element right after its items.
-                            ' rcttOPEN leaves the element open for a later rcttCLOSE record.
-                            If intSetRecTabIndent = 2 Then
+                            ' rcttOPEN_CLOSE closes the element right after its items. rcttOPEN
+                            ' leaves the element open for a later rcttCLOSE record.
+                            If intSetRecTagType = enORWEBAPI_POST_RECORD_TAG_TYPE.rcttOPEN_CLOSE Then
                                 strXmlRecData &= "</" & strZokuseiName & ">"
                             End If
 
@@ -1435,9 +1428,7 @@ PROC_ERR:
                     Exit For
                 Else
                     strRecName = .strSetRecordName
-                    ' intRecordTagType is declared String, so the enum value is stored as its
-                    ' digits. CInt turns it back into a number.
-                    intRecType = CInt(.intRecordTagType)
+                    intRecType = .intRecordTagType
                     intSetDataNo = .intSetDataNo
                     If intRecType = enORWEBAPI_POST_RECORD_TAG_TYPE.rcttOPEN_CLOSE Then
                         Select Case strRecName
@@ -1713,7 +1704,7 @@ PROC_ERR:
         Dim intLoop As Integer = 0
         Dim bolSetResult As Boolean = False
 
-        For intLoop = 1 To 3
+        For intLoop = 1 To cnORWEBAPI_PUBLIC_INSURANCE_INFO_MAX_COUNT
             With udtOrwebapiXmlKouhiInfo(intLoop).udtItemData(70)
                 If IsNumeric(.strItemData) Then
                     If CInt(.strItemData) > 0 Then
@@ -1943,9 +1934,7 @@ PROC_ERR:
         strRecName = Get_ResponseXml_RequestTypeToRootRecordName(strPmApiReqType)    'XMLレコード名
         strCmdResultMsgText = Get_ApiRequestRetCodeToMsgText(intCmdRetCode)    'リクエストセット実行結果メッセージテキスト
 
-        ' The loop bound is cnORWEBAPI_ADL_INFO_ADL_MAX_COUNT, whose value 10 matches the ten
-        ' rows. A larger value would repeat the last row, and a smaller one would drop rows.
-        For intLoop = 1 To cnORWEBAPI_ADL_INFO_ADL_MAX_COUNT
+        For intLoop = 1 To 10
             Select Case intLoop
                 Case 1
                     strRowText = "<?xml version=""1.0"" encoding=""UTF-8""?>"

@@ -708,7 +708,6 @@ PROC_ERR:
         If IsNothing(xRoot) Then
             Return strRecResult
         End If
-        Dim nodeName As String = xRoot.Name
         strRootName = Get_ResponseXml_RequestTypeToRootRecordName(intPmReqType)
         ' GetElementsByTagName searches below the document element, never the element itself. The
         ' record must therefore be a child, as in <xmlio2><acceptres>. A reply whose root is the
@@ -876,7 +875,6 @@ PROC_ERR:
         Dim intApiRespDataName As Integer = 0
         Dim intXmlItemId As Integer = 0
         Dim intHealthInfoCount As Integer = 0
-        Dim intKouhiInfoCount As Integer = 0
         Dim strKouhiFutanSeizenKbn As String = ""
         Dim bolSeihoOkikaeMSDrCode As Boolean = False
         Dim intSeihoOkikaeMSDrCodeHknNo As Integer = 0
@@ -1022,7 +1020,6 @@ PROC_ERR:
         Dim intApiRespDataName As Integer = 0
         Dim intXmlItemId As Integer = 0
         Dim intPubInsuInfoCount As Integer = 0
-        Dim intKouhiInfoCount As Integer = 0
         ' The slot's entries 0-3 are recreated on every call. Entry 0 stays without an item array,
         ' and entries are filled from 1.
         With udtOrwebapiResponseXml.udtHokenInfoData(intHknCombiNo)
@@ -1109,11 +1106,8 @@ PROC_ERR:
         On Error GoTo PROC_ERR
         Dim strXmlRecData As String = ""
         Dim strXmlRecData2 As String = ""
-        Dim strLoadRecData As String = ""
         Dim intSetRecNo As Integer = 0
-        Dim strRecTabIndent As String = ""
         Dim intSetRecTagType As Integer = 0
-        Dim strWriteZokusei As String = ""
         Dim strZokuseiName As String = ""
         Dim intLoadItemId As Integer = 0
         Dim strWriteItemName As String = ""
@@ -1725,7 +1719,6 @@ PROC_ERR:
     Public Sub Clear_XmlItemData()
         On Error GoTo PROC_ERR
         Dim intLoop1 As Integer = 0
-        Dim intLoop2 As Integer = 0
 
         ReDim udtOrwebapiXmlItemData(cnORWEBAPI_XML_MAX_ITEM_COUNT)
         ReDim udtOrwebapiXmlKouhiInfo(cnORWEBAPI_PUBLIC_INSURANCE_INFO_MAX_COUNT)
@@ -1753,7 +1746,6 @@ PROC_ERR:
         Dim intLoop As Integer = 0
         Dim intApiRespDataName As Integer = 0
         Dim intXmlItemId As Integer = 0
-        Dim intReceiptListCount As Integer = 0
         Dim intListCount As Integer = 0
 
         xNodeA = xPaIdList.GetElementsByTagName("Patient_Information")
@@ -1844,7 +1836,6 @@ PROC_ERR:
         Dim intLoop As Integer = 0
         Dim intApiRespDataName As Integer = 0
         Dim intXmlItemId As Integer = 0
-        Dim intReceiptListCount As Integer = 0
         Dim intListCount As Integer = 0
 
         xNodeA = xPaIdList.GetElementsByTagName("Patient_Information")

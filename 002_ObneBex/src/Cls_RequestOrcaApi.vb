@@ -232,8 +232,7 @@ bye_bye:
             '----- Basic 認証情報をセット 
             .Credentials = New NetworkCredential(strOrcaAuthUserName, strOrcaAuthUserPasswd)
             If strSslAuthCertFileName <> "" Then
-                Dim objX509Cert As New X509Certificate2
-                objX509Cert = New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
+                Dim objX509Cert As New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
                 .ClientCertificates.Add(objX509Cert)
             End If
         End With
@@ -329,11 +328,10 @@ Err_back:
         Dim HttpReqHandle As New WebRequestHandler
         '----- SSL 認証用クライアント証明書をセット
         If strSslAuthCertFileName <> "" Then
-            Dim objX509Cert As New X509Certificate2
             ' Also outside the Try, so a missing certificate file or a wrong password throws to
             ' the caller with the status already cleared. MachineKeySet keeps the private key in
             ' the machine key store, so loading does not depend on a user profile.
-            objX509Cert = New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
+            Dim objX509Cert As New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
             HttpReqHandle.ClientCertificates.Add(objX509Cert)
         End If
 
@@ -423,8 +421,7 @@ Err_back:
         Dim HttpReqHandle As New WebRequestHandler
         '----- SSL 認証用クライアント証明書をセット
         If strSslAuthCertFileName <> "" Then
-            Dim objX509Cert As New X509Certificate2
-            objX509Cert = New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
+            Dim objX509Cert As New X509Certificate2(strSslAuthCertFileName, strSslAuthCertFilePasswd, X509KeyStorageFlags.MachineKeySet)
             HttpReqHandle.ClientCertificates.Add(objX509Cert)
         End If
 

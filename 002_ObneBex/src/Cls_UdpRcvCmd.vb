@@ -124,12 +124,10 @@ err_back:
         On Error GoTo Err_back
         '
         Dim strRtRcvCmdStr As String
-        Dim intSetCmdType As Integer
 
         strRtRcvCmdStr = ""
-        intSetCmdType = intCmdType
 
-        Select Case intSetCmdType
+        Select Case intCmdType
             Case 10     'BELLATRA ORCA Linkのコマンド
                 strRtRcvCmdStr = "orcaapi"
         End Select
@@ -151,11 +149,9 @@ Err_back:
         On Error GoTo Err_back
         '
         Dim strRtRcvCmdName As String
-        Dim intSetCmdType As Integer
         strRtRcvCmdName = ""
-        intSetCmdType = intCmdType
 
-        Select Case intSetCmdType
+        Select Case intCmdType
             Case 10     'BELLATRA ORCA Linkのコマンド
                 strRtRcvCmdName = "ORCA連携API"
         End Select
@@ -184,8 +180,6 @@ Err_back:
         Dim lpToNextKeyPoint As Integer
         Dim lpDataLen As Integer
 
-        lpKeyCommaPosition = 0
-        lpKeyIsPoint = 0
         strHitString = ""
         strSetKeyName = ""
         lpKeyCommaPosition = 0

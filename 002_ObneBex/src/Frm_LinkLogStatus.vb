@@ -214,7 +214,6 @@ LABEL_ERROR:
         Dim ColorBgLogStatus As Color = Color.White
         Dim strLogMessage As String = ""
         Dim strLogUpDateTime As String = ""
-        Dim intDispPageCount As Integer = 0  '-- 画面に表示されたページ数
         Dim strLogMessageNo As String = ""
         Dim bolLogUpFlag As Boolean = False      '-- ログが追加更新されたフラグ
 
@@ -362,7 +361,7 @@ LABEL_ERROR:
             End If
 
             strLogUpDateTime = Format(datLogUpDateTime, "MM月dd日 HH:mm:ss")
-            strLogMessageNo = (Int(ii + 1)).ToString("0000")
+            strLogMessageNo = (ii + 1).ToString("0000")
 
             '-- リストの先頭に表示
             Dim lvi As New ListViewItem((New String() {strLogMessageNo,
@@ -375,7 +374,6 @@ LABEL_ERROR:
                                               ))
             lvi.BackColor = ColorBgLogStatus
             Lstv_LogStatus.Items.Add(lvi)
-            intDispPageCount = intDispPageCount + 1
         Next
 
         Lstv_LogStatus.Sort()

@@ -41,7 +41,6 @@ L0:
         On Error GoTo L0
 
         Dim intIni As Integer = 0
-        Dim j As Integer = 0
         Dim intDtValueId As Integer = 0
         Dim strDtValueName As String = ""
         With Cmb_OrcaOperationType
@@ -81,7 +80,6 @@ L0:
                     dr("name") = strDtValueName
                     l_dt.Rows.Add(dr)
 
-                    j = j + 1
                 End If
             Next
 
@@ -98,7 +96,6 @@ L0:
         On Error GoTo L0
 
         Dim intIni As Integer = 0
-        Dim j As Integer = 0
         Dim intDtValueId As Integer = 0
         Dim strDtValueName As String = ""
 
@@ -131,7 +128,6 @@ L0:
                 dr("name") = strDtValueName
                 l_dt.Rows.Add(dr)
 
-                j = j + 1
             Next
 
             .DataSource = l_dt
@@ -218,7 +214,7 @@ L0:
                 Case tpORCA_REG_OPTION_ITEM_ID.OPT_ORCA_LINKSTARTDATE
                     With udtOrcaLinkOption
                         If IsDate(strRegVal) Then
-                            .strLinkStartDate = CStr(strRegVal)
+                            .strLinkStartDate = strRegVal
                             Me.Dat_LinkStartDate.Value = CDate(strRegVal)
 
                         Else

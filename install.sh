@@ -6,11 +6,11 @@
 set -eu
 cd "$(dirname "$0")"
 install="${INSTALL_DIR:-$HOME/Quarirel/ObneBex}/"
-for project in 002_ObneBex/src/ObneBex.vbproj 001_RalroVel/src/RalroVel.vbproj; do
+for project in ObneBex/src/ObneBex.vbproj RalroVel/src/RalroVel.vbproj; do
     dotnet build "$project" -nologo -v q
 done
 mkdir -p "$install"
-cp -r 002_ObneBex/src/bin/Debug/net48/. 001_RalroVel/src/bin/Debug/net48/. "$install"
+cp -r ObneBex/src/bin/Debug/net48/. RalroVel/src/bin/Debug/net48/. "$install"
 settings="<appSettings><add key=\"BELLATRA_ORCA_LINK_FOLDER_PATH\" value=\"$install\" />"
 settings="$settings<add key=\"BELLATRA_ORCA_LINK_SUPPORT_DOWNLOADS_FOLDER_URL\" value=\"${UPDATE_URL:-http://127.0.0.1:18002/}\" /></appSettings>"
 sed -i "s#<configuration>#<configuration>$settings#" "$install/obnebex.exe.config" "$install/RalroVel.exe.config"
